@@ -61,6 +61,11 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
 
     Private currd As String = New String(My.Application.Info.Version.ToString())
 
+    ''' <summary>
+    ''' The key under which the statistics server keeps this computer's totals and limits.
+    ''' </summary>
+    Private appkey As String = My.Computer.Name
+
     Private LimitsEnabled As Integer = 0
 
     ''' <summary>

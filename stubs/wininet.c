@@ -1,0 +1,25 @@
+/* Stand-in for Windows' wininet.dll: InternetGetConnectedState only, as the form declares it
+   (ByRef Long, ByVal Long, returning Long: 64-bit long on Linux). Connected, with the LAN flag,
+   while a non-loopback interface is up and running; else not connected. */
+#include <ifaddrs.h>
+#include <net/if.h>
+#include <stddef.h>
+
+#define INTERNET_CONNECTION_LAN 0x2
+
+long InternetGetConnectedState(long *flags, long reserved)
+{
+    struct ifaddrs *list, *i;
+    long connected = 0;
+    (void)reserved;
+    *flags = 0;
+    if (getifaddrs(&list) != 0)
+        return 0;
+    for (i = list; i != NULL; i = i->ifa_next)
+        if ((i->ifa_flags & IFF_UP) && (i->ifa_flags & IFF_RUNNING) && !(i->ifa_flags & IFF_LOOPBACK))
+            connected = 1;
+    freeifaddrs(list);
+    if (connected)
+        *flags = INTERNET_CONNECTION_LAN;
+    return connected;
+}
