@@ -248,7 +248,7 @@ Partial NotInheritable Class NetMeterRevolutionMain
         Me.MinimizeBox = False
         Me.Name = "NetMeterRevolutionMain"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "NetMeter Revolution"
         Me.TopMost = True
         Me.ContextMenuStrip1.ResumeLayout(False)

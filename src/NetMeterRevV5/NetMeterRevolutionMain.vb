@@ -335,8 +335,8 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
             upspeed = upspeed / 1024 / 1024
         End If
 
-        txt1 = txt1 & downspeed.ToString(down) & " " & dunit & ""
-        txt2 = txt2 & upspeed.ToString(up) & " " & ext2 & ""
+        txt1 = txt1 & downspeed.ToString("0.#") & " " & dunit & "B/s"
+        txt2 = txt2 & upspeed.ToString("0.#") & " " & ext2 & "B/s"
 
         Label1.Text = txt1
         Label2.Text = txt2
@@ -577,12 +577,11 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
 
             'Reading Offset Preferences
 
-            Dim pointLeft As Integer = CInt(rk.GetValue("NetMeterLeft"))
-            Dim pointTop As Integer = CInt(rk.GetValue("NetMeterTop"))
+            Dim pointLeft As Integer = CInt(rk.GetValue("NetMeterLeft", Me.Left))
+            Dim pointTop As Integer = CInt(rk.GetValue("NetMeterTop", Me.Top))
             ' CBool parses the "True"/"False" text written by MovetoExitPosition. If the values
-            ' are absent, CInt and CBool of Nothing give 0 and False, so the form lands at (0, 0)
-            ' and is not topmost.
-            Dim pointReveal As Boolean = CBool(rk.GetValue("IsRevealed"))
+            ' are absent, the current position and topmost state stay.
+            Dim pointReveal As Boolean = CBool(rk.GetValue("IsRevealed", Me.TopMost))
 
             Me.TopMost = pointReveal
             rk.Close()

@@ -12,17 +12,17 @@ Namespace App.Holders
             Private Sub LoadCounters()
                 ValueClasses.Clear()
 
-                Dim instancenames() As String = New PerformanceCounterCategory("Network Adapter").GetInstanceNames()
+                Dim instancenames() As String = New PerformanceCounterCategory("Network Interface").GetInstanceNames()
                 Dim instance As String
                 For Each instance In instancenames
 
                     ' Only this exact instance name is skipped; every other adapter gets an entry.
                     If instance <> "MS TCP Loopback" Then
                         Dim pcx As New CounterEntry(instance)
-                        pcx.RawCounter = New PerformanceCounter("Network Adapter", "Bytes Received/sec", instance)
+                        pcx.RawCounter = New PerformanceCounter("Network Interface", "Bytes Received/sec", instance)
                         ' Despite the names, RawCounter holds bytes received and BaseCounter holds
                         ' bytes sent.
-                        pcx.BaseCounter = New PerformanceCounter("Network Adapter", "Bytes Sent/sec", instance)
+                        pcx.BaseCounter = New PerformanceCounter("Network Interface", "Bytes Sent/sec", instance)
 
                         ValueClasses.Add(pcx)
                         ' Takes the first reading now, so the first ComputeDeltas gives bytes
