@@ -7,7 +7,7 @@ Partial NotInheritable Class NetMeterRevolutionMain
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
-            DoServerRequest2("" & appkey)
+            DoServerRequest2("offline?key=" & appkey)
             PreSave()
             MovetoExitPosition()
             If disposing Then

@@ -66,6 +66,11 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     ''' </summary>
     Private appkey As String = My.Computer.Name
 
+    ''' <summary>
+    ''' The statistics server's address, from the setting Server in App.config.
+    ''' </summary>
+    Private Server As String = System.Configuration.ConfigurationManager.AppSettings("Server")
+
     Private LimitsEnabled As Integer = 0
 
     ''' <summary>
@@ -112,7 +117,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
             PreLoad()
             PreSave()
             LimitSettingsPreCheck()
-            DoServerRequest2("" & appkey)
+            DoServerRequest2("online?key=" & appkey)
 
         Catch ex As Exception
         End Try
@@ -120,13 +125,13 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     End Sub
     Private Sub CheckForUpdates()
 
-        Dim LatestVersion As String = DoServerRequest2("")
+        Dim LatestVersion As String = DoServerRequest2("version")
         ' This is a plain string comparison, so any difference from the running version, older or
         ' newer, triggers the prompt.
         If LatestVersion <> currd Then
-            If MessageBox.Show("" & currd & "" & LatestVersion & "", _
-                               "", MessageBoxButtons.YesNo) = DialogResult.Yes Then
-                Process.Start("")
+            If MessageBox.Show("Version " & currd & " is installed and " & LatestVersion & " is available. Download it?", _
+                               "Update", MessageBoxButtons.YesNo) = DialogResult.Yes Then
+                Process.Start(Server & "download")
                 Application.Exit()
             End If
         End If
@@ -134,13 +139,13 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     End Sub
     Public Sub PreSave()
         Try
-            Select Case New String(DoServerRequest2("" & appkey & "" & scdateString))
+            Select Case New String(DoServerRequest2("exists?key=" & appkey & "&date=" & scdateString))
 
                 Case ""
 
                     SavetoDB()
 
-                Case ""
+                Case "1"
                     UpdateDB()
             End Select
         Catch ex As Exception
@@ -149,7 +154,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     End Sub
     Public Sub LimitSettingsPreCheck()
         Try
-            Select Case New String(DoServerRequest2("" & appkey))
+            Select Case New String(DoServerRequest2("limits?key=" & appkey))
 
                 Case ""
                     SaveLimits()
@@ -160,12 +165,12 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     End Sub
     Private Sub SaveLimits()
         Try
-            Select Case New String(DoServerRequest2("" & appkey))
+            Select Case New String(DoServerRequest2("newlimits?key=" & appkey))
 
                 Case ""
 
                 Case Else
-                    DoServerRequest2("" & appkey & "")
+                    DoServerRequest2("error?key=" & appkey & "&in=limits")
             End Select
         Catch ex As Exception
 
@@ -175,7 +180,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     Public Sub PreLoad()
         Try
             Const SEPARATOR As Char = "="c
-            Dim Result As String = New String(DoServerRequest2("" & appkey & "" & scdateString))
+            Dim Result As String = New String(DoServerRequest2("load?key=" & appkey & "&date=" & scdateString))
             Dim VarArr() As String
             Dim Line As String
             ' Each entry is expected as key=value. Zero or negative totals are reset to 0. A
@@ -184,19 +189,19 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
 
                 VarArr = Line.Split(SEPARATOR)
 
-                If VarArr(0).Trim() = "" Then
+                If VarArr(0).Trim() = "down" Then
                     netdown = CLng(VarArr(1))
                     If netdown > 0 Then
                     Else
                         netdown = 0
                     End If
-                ElseIf VarArr(0).Trim() = "" Then
+                ElseIf VarArr(0).Trim() = "up" Then
                     netup = CLng(VarArr(1))
                     If netup > 0 Then
                     Else
                         netup = 0
                     End If
-                ElseIf VarArr(0).Trim() = "" Then
+                ElseIf VarArr(0).Trim() = "hub" Then
                     nethub = CLng(VarArr(1))
                     If nethub > 0 Then
                     Else
@@ -212,15 +217,15 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     End Sub
     Public Sub SavetoDB()
         Try
-            Dim Result As String = New String(DoServerRequest2("" & appkey & "" & scdateString _
-                & "" & netdown & "" & netup & "" & nethub))
+            Dim Result As String = New String(DoServerRequest2("save?key=" & appkey & "&date=" & scdateString _
+                & "&down=" & netdown & "&up=" & netup & "&hub=" & nethub))
 
             Select Case Result.Trim()
 
                 Case ""
 
                 Case Else
-                    DoServerRequest2("" & appkey & "")
+                    DoServerRequest2("error?key=" & appkey & "&in=save")
 
             End Select
 
@@ -230,15 +235,15 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     End Sub
     Public Sub UpdateDB()
         Try
-            Dim Result As String = New String(DoServerRequest2("" & appkey & "" & scdateString _
-                & "" & netdown & "" & netup & "" & nethub))
+            Dim Result As String = New String(DoServerRequest2("update?key=" & appkey & "&date=" & scdateString _
+                & "&down=" & netdown & "&up=" & netup & "&hub=" & nethub))
 
             Select Case Result.Trim()
 
                 Case ""
 
                 Case Else
-                    DoServerRequest2("" & appkey & "")
+                    DoServerRequest2("error?key=" & appkey & "&in=update")
 
             End Select
 
@@ -365,7 +370,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     End Sub
     Private Sub StatisticsMain(ByVal sender As Object, ByVal e As System.EventArgs) Handles ViewStatisticsToolStripMenuItem.Click
 
-        Process.Start("" & appkey)
+        Process.Start(Server & "stats?key=" & appkey)
 
     End Sub
     Private Sub Exitapp(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExitNetMeterToolStripMenuItem.Click
@@ -397,7 +402,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     Private Sub CheckClockNDay()
         Try
             Const SEPARATOR As Char = "="c
-            Dim Result As String = New String(DoServerRequest2("" & appkey))
+            Dim Result As String = New String(DoServerRequest2("limits?key=" & appkey))
             Dim VarArr() As String
             Dim Line As String
             For Each Line In Result.Split(ControlChars.Lf)
@@ -478,25 +483,25 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
 
                 Case 1
                     Try
-                        DoServerRequest2("" & appkey)
+                        DoServerRequest2("alert?key=" & appkey)
 
                     Catch ex As Exception
 
                     End Try
-                    Shell("", AppWinStyle.MinimizedFocus)
+                    Shell("shutdown.exe -l", AppWinStyle.MinimizedFocus)
 
                 Case 2
                     Try
-                        DoServerRequest2("" & appkey)
+                        DoServerRequest2("alert?key=" & appkey)
 
                     Catch ex As Exception
 
                     End Try
-                    Shell("", AppWinStyle.MinimizedFocus)
+                    Shell("shutdown.exe -s", AppWinStyle.MinimizedFocus)
 
                 Case 3
                     Try
-                        DoServerRequest2("" & appkey)
+                        DoServerRequest2("alert?key=" & appkey)
 
                     Catch ex As Exception
 
@@ -603,7 +608,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     End Sub
     Private Sub ReportaBug(ByVal sender As Object, ByVal e As System.EventArgs) Handles ReportABugToolStripMenuItem.Click
 
-        Process.Start("")
+        Process.Start(Server & "bug")
 
     End Sub
 
@@ -643,7 +648,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     End Sub
     Private Sub Donation(ByVal sender As Object, ByVal e As System.EventArgs) Handles DonateToolStripMenuItem.Click
 
-        Process.Start("")
+        Process.Start(Server & "donate")
 
     End Sub
     Private Sub AlwaysTopResryalTrue(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrueToolStripMenuItem.Click
@@ -663,11 +668,11 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     End Sub
     Private Sub viewstatsbtn_Click(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _viewstatsbtn2.Click
         If e.Button = Windows.Forms.MouseButtons.Left Then
-            Process.Start("" & appkey)
+            Process.Start(Server & "stats?key=" & appkey)
         End If
     End Sub
     ''' <summary>
-    ''' Only the first line of the response body is returned. Any exception from creating the
+    ''' The whole response body is returned. Any exception from creating the
     ''' request, fetching the response or reading it is caught here, and the function returns an
     ''' empty string.
     ''' </summary>
@@ -677,11 +682,11 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
             Dim sContents As String
             Dim oSR As StreamReader
             Dim oResponse As System.IO.Stream
-            Dim oWR As WebRequest = WebRequest.Create("" & page)
+            Dim oWR As WebRequest = WebRequest.Create(Server & page)
             oResponse = oWR.GetResponse().GetResponseStream()
             oSR = New StreamReader(oResponse)
 
-            sContents = New String(oSR.ReadLine())
+            sContents = New String(oSR.ReadToEnd())
             oResponse.Dispose()
             oSR.Dispose()
             DoServerRequest2 = sContents
