@@ -216,7 +216,7 @@ Partial NotInheritable Class NetMeterRevolutionMain
         Me._viewstatsbtn2.Name = "viewstatsbtn"
         Me._viewstatsbtn2.Size = New System.Drawing.Size(57, 13)
         Me._viewstatsbtn2.TabIndex = 5
-        Me._viewstatsbtn2.Text = ""
+        Me._viewstatsbtn2.Text = "Stats"
         '
         'UploadData
         '

@@ -528,7 +528,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
 
         Try
             Dim regKey As Microsoft.Win32.RegistryKey
-            regKey = Registry.CurrentUser.OpenSubKey("", True)
+            regKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
             regKey.SetValue(name, path)
 
         Catch ex As Exception
@@ -541,7 +541,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
 
         Try
             Dim regKey As Microsoft.Win32.RegistryKey
-            regKey = Registry.CurrentUser.OpenSubKey("", True)
+            regKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
             ' Passing False means no exception is raised when the value is already absent.
             regKey.DeleteValue(name, False)
 
