@@ -11,6 +11,8 @@ Partial NotInheritable Class NetMeterRevolutionMain
             PreSave()
             MovetoExitPosition()
             If disposing Then
+                ' Under Mono, a tray icon disposed while shown leaves a window whose finalizer blocks the exit.
+                NMTray.Visible = False
                 If (Not (components) Is Nothing) Then
                     components.Dispose()
                 End If
