@@ -22,7 +22,6 @@ Public Class Desktop
     Public Shared ReadOnly Stubs As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs"))
     Private ReadOnly StatServer As Process
     Private ReadOnly Saved As New Dictionary(Of String, Object)
-    Private Shared ReadOnly Forms As New List(Of NetMeterRevolutionMain)
 
     Public Sub New()
         Registry.CurrentUser.CreateSubKey(RunKey).Close()
@@ -36,9 +35,6 @@ Public Class Desktop
 
     Public Sub Dispose() Implements IDisposable.Dispose
         StatServer.Kill()
-        For Each f As NetMeterRevolutionMain In Forms
-            f.NMTray.Visible = False
-        Next
         For Each value As KeyValuePair(Of String, Object) In Saved
             Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey(If(value.Key = RunKey, RunKey, ""), True)
             Dim name As String = If(value.Key = RunKey, "NetMeter Revolution", value.Key)
@@ -53,16 +49,6 @@ Public Class Desktop
         Dim p As Process = Process.Start(info)
         p.StandardOutput.ReadLine()
         Return p
-    End Function
-
-    ''' <summary>
-    ''' A new form. Under Mono, a tray icon disposed while visible leaves a window whose finalizer
-    ''' hangs the unload of the tests' AppDomain, so the fixture hides each form's icon at the end.
-    ''' </summary>
-    Public Shared Function NewForm() As NetMeterRevolutionMain
-        Dim f As New NetMeterRevolutionMain()
-        Forms.Add(f)
-        Return f
     End Function
 
     Public Shared Function Fetch(ByVal page As String) As String

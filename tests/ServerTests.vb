@@ -21,7 +21,7 @@ Public Class ServerTests
 
     ''' <summary>A form, shown, that has counted some traffic and been through one minute's save.</summary>
     Private Shared Function CountedForm() As NetMeterRevolutionMain
-        Dim f As NetMeterRevolutionMain = NewForm()
+        Dim f As New NetMeterRevolutionMain()
         f.Show()
         Tick(f.Timer1)
         MakeTraffic(100000)
@@ -45,7 +45,7 @@ Public Class ServerTests
         Assert.True(down > 100000)
         Assert.StartsWith("down=" & down & vbLf, Fetch("load?key=" & Key & "&date=" & Today))
         f.Dispose()
-        f = NewForm()
+        f = New NetMeterRevolutionMain()
         f.Show()
         Assert.Equal(down, Total(f))
         f.Dispose()
@@ -70,7 +70,7 @@ Public Class ServerTests
         Dim prompt As String = Nothing
         Dim ui As New Threading.Thread(
             Sub()
-                Dim f As NetMeterRevolutionMain = NewForm()
+                Dim f As New NetMeterRevolutionMain()
                 Field("Server").SetValue(f, "http://localhost:8092/")
                 Dim answer As New Timer With {.Interval = 200}
                 AddHandler answer.Tick, Sub()
@@ -96,7 +96,7 @@ Public Class ServerTests
     ' click's attempt shows as that, and the page it names is fetched from the server.
     <Fact>
     Public Sub StatisticsOpensThisKeysStatsPage()
-        Dim f As NetMeterRevolutionMain = NewForm()
+        Dim f As New NetMeterRevolutionMain()
         Assert.Throws(Of ComponentModel.Win32Exception)(Sub() f.ViewStatisticsToolStripMenuItem.PerformClick())
         Assert.Throws(Of ComponentModel.Win32Exception)(Sub() Raise(f._viewstatsbtn2, "OnClick", LeftButton()))
         Assert.Contains("Statistics of " & Key, Fetch("stats?key=" & Key))
@@ -105,7 +105,7 @@ Public Class ServerTests
 
     <Fact>
     Public Sub DonateAndReportABugOpenTheirPages()
-        Dim f As NetMeterRevolutionMain = NewForm()
+        Dim f As New NetMeterRevolutionMain()
         Assert.Throws(Of ComponentModel.Win32Exception)(Sub() f.DonateToolStripMenuItem.PerformClick())
         Assert.Throws(Of ComponentModel.Win32Exception)(Sub() f.ReportABugToolStripMenuItem.PerformClick())
         Assert.Contains("donate", Fetch("donate"))
@@ -157,7 +157,7 @@ Public Class ServerTests
     <Fact>
     Public Sub ConnectionCheckResumesTheMinuteSaveWhileConnected()
         Dim connected As Boolean = NetworkInterface.GetAllNetworkInterfaces().Any(Function(n) n.OperationalStatus = OperationalStatus.Up AndAlso n.NetworkInterfaceType <> NetworkInterfaceType.Loopback)
-        Dim f As NetMeterRevolutionMain = NewForm()
+        Dim f As New NetMeterRevolutionMain()
         f.UploadData.Enabled = Not connected
         Tick(f.CCTestTimer)
         Assert.Equal(connected, f.UploadData.Enabled)

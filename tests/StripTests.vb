@@ -18,7 +18,7 @@ Public Class StripTests
         For Each name As String In {"NetMeterLeft", "NetMeterTop", "IsRevealed"}
             hkcu.DeleteValue(name, False)
         Next
-        Using f As NetMeterRevolutionMain = NewForm()
+        Using f As New NetMeterRevolutionMain()
             f.Show()
             Assert.Equal(Corner(f), f.Location)
             Assert.Equal(FormBorderStyle.None, f.FormBorderStyle)
@@ -28,7 +28,7 @@ Public Class StripTests
         hkcu.SetValue("NetMeterLeft", 123)
         hkcu.SetValue("NetMeterTop", 45)
         hkcu.SetValue("IsRevealed", "False")
-        Using f As NetMeterRevolutionMain = NewForm()
+        Using f As New NetMeterRevolutionMain()
             f.Show()
             Assert.Equal(New Point(123, 45), f.Location)
             Assert.False(f.TopMost)
@@ -52,7 +52,7 @@ Public Class StripTests
 
     <Fact>
     Public Sub SpeedsShowAsANumberWithItsUnitAfterTheTick()
-        Using f As NetMeterRevolutionMain = NewForm()
+        Using f As New NetMeterRevolutionMain()
             Tick(f.Timer1)
             MakeTraffic(4000000)
             Tick(f.Timer1)
@@ -63,7 +63,7 @@ Public Class StripTests
 
     <Fact>
     Public Sub UnitFollowsTheSpeed()
-        Using f As NetMeterRevolutionMain = NewForm()
+        Using f As New NetMeterRevolutionMain()
             f.downspeed = 500
             f.upspeed = 2048
             Raise(f, "DisplayOnTaskbar")
@@ -77,7 +77,7 @@ Public Class StripTests
 
     <Fact>
     Public Sub TrayLeftClickAndMenuToggleTheStrip()
-        Using f As NetMeterRevolutionMain = NewForm()
+        Using f As New NetMeterRevolutionMain()
             f.Show()
             Raise(f.NMTray, "OnMouseClick", LeftButton())
             Assert.False(f.Visible)
@@ -92,7 +92,7 @@ Public Class StripTests
 
     <Fact>
     Public Sub AlwaysOnTopEnableAndDisable()
-        Using f As NetMeterRevolutionMain = NewForm()
+        Using f As New NetMeterRevolutionMain()
             f.FalseToolStripMenuItem.PerformClick()
             Assert.False(f.TopMost)
             f.TrueToolStripMenuItem.PerformClick()
@@ -102,7 +102,7 @@ Public Class StripTests
 
     <Fact>
     Public Sub AutoStartEnableWritesTheRunValueAndDisableRemovesIt()
-        Using f As NetMeterRevolutionMain = NewForm()
+        Using f As New NetMeterRevolutionMain()
             f.EnableToolStripMenuItem.PerformClick()
             Assert.Equal(Application.ExecutablePath, Registry.CurrentUser.OpenSubKey(RunKey).GetValue("NetMeter Revolution"))
             f.DisableToolStripMenuItem.PerformClick()
@@ -112,7 +112,7 @@ Public Class StripTests
 
     <Fact>
     Public Sub ResetWindowPositionGoesBackToTheCorner()
-        Using f As NetMeterRevolutionMain = NewForm()
+        Using f As New NetMeterRevolutionMain()
             f.Show()
             f.Location = New Point(30, 30)
             f.SetDefaultFormPositionToolStripMenuItem.PerformClick()
@@ -122,7 +122,7 @@ Public Class StripTests
 
     <Fact>
     Public Sub DragFollowsTheMouseWhileTheLeftButtonIsHeld()
-        Using f As NetMeterRevolutionMain = NewForm()
+        Using f As New NetMeterRevolutionMain()
             f.Show()
             f.Location = New Point(100, 100)
             Cursor.Position = New Point(150, 120)
@@ -138,13 +138,13 @@ Public Class StripTests
 
     <Fact>
     Public Sub ExitSavesPositionAndTopmostForTheNextStart()
-        Dim f As NetMeterRevolutionMain = NewForm()
+        Dim f As New NetMeterRevolutionMain()
         f.Show()
         f.Location = New Point(321, 123)
         f.TopMost = False
         f.ExitNetMeterToolStripMenuItem.PerformClick()
         Assert.True(f.IsDisposed)
-        f = NewForm()
+        f = New NetMeterRevolutionMain()
         f.Show()
         Assert.Equal(New Point(321, 123), f.Location)
         Assert.False(f.TopMost)
