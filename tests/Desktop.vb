@@ -18,6 +18,7 @@ Public Class Desktop
     Implements IDisposable
 
     Public Const RunKey As String = "Software\Microsoft\Windows\CurrentVersion\Run"
+    Public Shared ReadOnly PositionValues As String() = {"NetMeterLeft", "NetMeterTop", "IsRevealed"}
     Public Shared ReadOnly Server As String = Configuration.ConfigurationManager.AppSettings("Server")
     Public Shared ReadOnly Stubs As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs"))
     Private ReadOnly StatServer As Process
@@ -25,7 +26,7 @@ Public Class Desktop
 
     Public Sub New()
         Registry.CurrentUser.CreateSubKey(RunKey).Close()
-        For Each name As String In {"NetMeterLeft", "NetMeterTop", "IsRevealed"}
+        For Each name As String In PositionValues
             Saved(name) = Registry.CurrentUser.GetValue(name)
         Next
         Saved(RunKey) = Registry.CurrentUser.OpenSubKey(RunKey).GetValue("NetMeter Revolution")

@@ -15,7 +15,7 @@ Public Class StripTests
     <Fact>
     Public Sub StartOpensInTheCornerThenAtTheSavedPosition()
         Dim hkcu As RegistryKey = Registry.CurrentUser.OpenSubKey("", True)
-        For Each name As String In {"NetMeterLeft", "NetMeterTop", "IsRevealed"}
+        For Each name As String In PositionValues
             hkcu.DeleteValue(name, False)
         Next
         Using f As New NetMeterRevolutionMain()
