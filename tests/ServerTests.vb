@@ -60,6 +60,10 @@ Public Class ServerTests
         Tick(f.UploadData)
         Assert.Equal(Today, Field("scdateString").GetValue(f))
         Assert.Equal(stored, Total(f))
+        Field("appkey").SetValue(f, "nothing stored " & Guid.NewGuid().ToString())
+        Field("scdateString").SetValue(f, "01012000")
+        Tick(f.UploadData)
+        Assert.Equal(0L, Total(f))
         f.Dispose()
     End Sub
 

@@ -384,13 +384,16 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
         Dim CCTest As DateTime = DateTime.Now
         Dim ccdate = CCTest.ToString("ddMMyyyy")
 
-        ' When the local date rolls over, the date key moves to the new day and the totals are
-        ' reloaded for that key before PreSave writes them.
+        ' When the local date rolls over, the date key moves to the new day and the totals start
+        ' from zero, or from what is stored for that key, before PreSave writes them.
         If ccdate = scdateString Then
 
         Else
 
             scdateString = ccdate
+            netdown = 0
+            netup = 0
+            nethub = 0
             PreLoad()
 
         End If
