@@ -68,14 +68,12 @@ Public Class ServerTests
     End Sub
 
     ' On a thread of its own, so no quit message left by another test's exit ends the modal box.
-    <Fact>
-    Public Sub UpdateCheckPromptsWhenTheServerHasAnotherVersion()
-        Dim other As Process = StartServer("http://localhost:8092/", "9.9.9.9")
+    Private Shared Function UpdatePrompt(ByVal server As String) As String
         Dim prompt As String = Nothing
         Dim ui As New Threading.Thread(
             Sub()
                 Dim f As New NetMeterRevolutionMain()
-                Field("Server").SetValue(f, "http://localhost:8092/")
+                Field("Server").SetValue(f, server)
                 Dim answer As New Timer With {.Interval = 200}
                 AddHandler answer.Tick, Sub()
                                             For Each open As Form In Application.OpenForms
@@ -92,8 +90,17 @@ Public Class ServerTests
             End Sub)
         ui.Start()
         ui.Join()
+        Return prompt
+    End Function
+
+    <Fact>
+    Public Sub UpdateCheckPromptsWhenTheServerHasAnotherVersion()
+        Dim other As Process = StartServer("http://localhost:8092/", "9.9.9.9")
+        Dim prompt As String = UpdatePrompt("http://localhost:8092/")
         other.Kill()
+        other.WaitForExit()
         Assert.Equal("Update", prompt)
+        Assert.Null(UpdatePrompt("http://localhost:8092/"))
     End Sub
 
     ' Under Mono, Process.Start of a URL fails with Win32Exception (see shared/mono-notes.md): the

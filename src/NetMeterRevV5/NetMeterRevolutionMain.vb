@@ -127,8 +127,8 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
 
         Dim LatestVersion As String = DoServerRequest2("version")
         ' This is a plain string comparison, so any difference from the running version, older or
-        ' newer, triggers the prompt.
-        If LatestVersion <> currd Then
+        ' newer, triggers the prompt. An empty answer means the server could not be reached.
+        If LatestVersion <> "" AndAlso LatestVersion <> currd Then
             If MessageBox.Show("Version " & currd & " is installed and " & LatestVersion & " is available. Download it?", _
                                "Update", MessageBoxButtons.YesNo) = DialogResult.Yes Then
                 Process.Start(Server & "download")
