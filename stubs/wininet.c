@@ -1,5 +1,5 @@
 /* Stand-in for Windows' wininet.dll: InternetGetConnectedState only, as the form declares it
-   (ByRef Long, ByVal Long, returning Long: 64-bit long on Linux). Connected, with the LAN flag,
+   (ByRef Integer, ByVal Integer, returning Integer: 32-bit DWORD and BOOL). Connected, with the LAN flag,
    while a non-loopback interface is up and running; else not connected. */
 #include <ifaddrs.h>
 #include <net/if.h>
@@ -7,10 +7,10 @@
 
 #define INTERNET_CONNECTION_LAN 0x2
 
-long InternetGetConnectedState(long *flags, long reserved)
+int InternetGetConnectedState(unsigned int *flags, unsigned int reserved)
 {
     struct ifaddrs *list, *i;
-    long connected = 0;
+    int connected = 0;
     (void)reserved;
     *flags = 0;
     if (getifaddrs(&list) != 0)

@@ -8,7 +8,7 @@ Namespace NetMeterRevV5
 Partial Public NotInheritable Class NetMeterRevolutionMain
 
     Private Declare Function InternetGetConnectedState Lib "wininet" _
-    (ByRef dwFlag As Long, ByVal dwReserved As Long) As Long
+    (ByRef dwFlag As Integer, ByVal dwReserved As Integer) As Integer
 
     Private Const INTERNET_CONNECTION_LAN As Long = &H2
     Private Const INTERNET_CONNECTION_MODEM As Long = &H1
@@ -19,8 +19,8 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
 
     Function IsWebConnected(Optional ByRef ConnType As String = "") As Boolean
 
-        Dim dwFlags As Long
-        IsWebConnected = InternetGetConnectedState(dwFlags, 0&)
+        Dim dwFlags As Integer
+        IsWebConnected = InternetGetConnectedState(dwFlags, 0)
 
         Select Case IsWebConnected
             Case (dwFlags And INTERNET_CONNECTION_LAN) <> 0
