@@ -25,6 +25,8 @@ Public Class StripTests
             Assert.True(f.TopMost)
             Assert.True(f.NMTray.Visible)
         End Using
+        ' Under Mono, the form's closing of its own handle to this key ends this one too.
+        hkcu = Registry.CurrentUser.OpenSubKey("", True)
         hkcu.SetValue("NetMeterLeft", 123)
         hkcu.SetValue("NetMeterTop", 45)
         hkcu.SetValue("IsRevealed", "False")

@@ -22,7 +22,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
         Dim dwFlags As Integer
         IsWebConnected = InternetGetConnectedState(dwFlags, 0)
 
-        Select Case IsWebConnected
+        Select Case True
             Case (dwFlags And INTERNET_CONNECTION_LAN) <> 0
                 ConnType = "LAN"
             Case (dwFlags And INTERNET_CONNECTION_MODEM) <> 0
@@ -533,6 +533,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
             Dim regKey As Microsoft.Win32.RegistryKey
             regKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
             regKey.SetValue(name, path)
+            regKey.Close()
 
         Catch ex As Exception
 
@@ -547,6 +548,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
             regKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
             ' Passing False means no exception is raised when the value is already absent.
             regKey.DeleteValue(name, False)
+            regKey.Close()
 
         Catch ex As Exception
 
@@ -557,11 +559,12 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
         Try
             Dim rk As RegistryKey = Registry.CurrentUser.OpenSubKey("", True)
 
-            Dim appsubkey As RegistryKey = rk.OpenSubKey("")
-
             If rk Is Nothing Then
-                rk.OpenSubKey("")
+                rk = Registry.CurrentUser.CreateSubKey("")
             End If
+
+            Dim appsubkey As RegistryKey = rk.OpenSubKey("")
+            appsubkey.Close()
             rk.Close()
 
             Dim appnmrvk As RegistryKey = Registry.CurrentUser.OpenSubKey("", True)
@@ -570,6 +573,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
             appnmrvk.SetValue("NetMeterLeft", CType(Me.Location.X, Object))
             appnmrvk.SetValue("NetMeterTop", CType(Me.Location.Y, Object))
             appnmrvk.SetValue("IsRevealed", Me.TopMost.ToString())
+            appnmrvk.Close()
 
         Catch ex As Exception
 
@@ -681,10 +685,10 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     ''' </summary>
     Public Function DoServerRequest2(ByVal page As String) As String
 
+        Dim oResponse As System.IO.Stream = Nothing
         Try
             Dim sContents As String
             Dim oSR As StreamReader
-            Dim oResponse As System.IO.Stream
             Dim oWR As WebRequest = WebRequest.Create(Server & page)
             oResponse = oWR.GetResponse().GetResponseStream()
             oSR = New StreamReader(oResponse)
@@ -695,6 +699,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
             DoServerRequest2 = sContents
 
         Catch ex As Exception
+            If oResponse IsNot Nothing Then oResponse.Dispose()
             DoServerRequest2 = ""
 
         End Try
