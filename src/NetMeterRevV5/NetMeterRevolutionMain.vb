@@ -52,14 +52,13 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     Public downspeed As Double = 0
     Public upspeed As Double = 0
 
-    Dim scdatetime As DateTime = DateTime.Now
     ''' <summary>
     ''' Format is a two-digit day, two-digit month and four-digit year with no separators. This
     ''' string keys the day's totals on the server.
     ''' </summary>
-    Dim scdateString = scdatetime.ToString("ddMMyyyy")
+    Dim scdateString As String = DateTime.Now.ToString("ddMMyyyy")
 
-    Private currd As String = New String(My.Application.Info.Version.ToString())
+    Private currd As String = My.Application.Info.Version.ToString()
 
     ''' <summary>
     ''' The key under which the statistics server keeps this computer's totals and limits.
@@ -109,8 +108,6 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
         UploadData.Start()
         CCTestTimer.Enabled = True
 
-        UploadData.Start()
-        CCTestTimer.Enabled = True
         CCTestTimer.Interval = 5000
         CCTestTimer.Start()
         Try
@@ -139,7 +136,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     End Sub
     Public Sub PreSave()
         Try
-            Select Case New String(DoServerRequest2("exists?key=" & appkey & "&date=" & scdateString))
+            Select Case DoServerRequest2("exists?key=" & appkey & "&date=" & scdateString)
 
                 Case ""
 
@@ -154,7 +151,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     End Sub
     Public Sub LimitSettingsPreCheck()
         Try
-            Select Case New String(DoServerRequest2("limits?key=" & appkey))
+            Select Case DoServerRequest2("limits?key=" & appkey)
 
                 Case ""
                     SaveLimits()
@@ -165,7 +162,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     End Sub
     Private Sub SaveLimits()
         Try
-            Select Case New String(DoServerRequest2("newlimits?key=" & appkey))
+            Select Case DoServerRequest2("newlimits?key=" & appkey)
 
                 Case ""
 
@@ -180,7 +177,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     Public Sub PreLoad()
         Try
             Const SEPARATOR As Char = "="c
-            Dim Result As String = New String(DoServerRequest2("load?key=" & appkey & "&date=" & scdateString))
+            Dim Result As String = DoServerRequest2("load?key=" & appkey & "&date=" & scdateString)
             Dim VarArr() As String
             Dim Line As String
             ' Each entry is expected as key=value. Zero or negative totals are reset to 0. A
@@ -217,8 +214,8 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     End Sub
     Public Sub SavetoDB()
         Try
-            Dim Result As String = New String(DoServerRequest2("save?key=" & appkey & "&date=" & scdateString _
-                & "&down=" & netdown & "&up=" & netup & "&hub=" & nethub))
+            Dim Result As String = DoServerRequest2("save?key=" & appkey & "&date=" & scdateString _
+                & "&down=" & netdown & "&up=" & netup & "&hub=" & nethub)
 
             Select Case Result.Trim()
 
@@ -235,8 +232,8 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     End Sub
     Public Sub UpdateDB()
         Try
-            Dim Result As String = New String(DoServerRequest2("update?key=" & appkey & "&date=" & scdateString _
-                & "&down=" & netdown & "&up=" & netup & "&hub=" & nethub))
+            Dim Result As String = DoServerRequest2("update?key=" & appkey & "&date=" & scdateString _
+                & "&down=" & netdown & "&up=" & netup & "&hub=" & nethub)
 
             Select Case Result.Trim()
 
@@ -285,8 +282,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
             End If
         Next
         If downspeed < 0 OrElse upspeed < 0 Then
-            Dim CorrectSpeed As DialogResult
-            CorrectSpeed = MessageBox.Show("Speed values cant be negative values!", "")
+            MessageBox.Show("Speed values cant be negative values!", "")
             Application.Exit()
         End If
 
@@ -297,8 +293,6 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     Private Sub DisplayOnTaskbar()
 
         Dim dunit = ""
-        Dim down = "KB/s"
-        Dim up = "KB/s"
 
         Dim txt1 = ""
         Dim txt2 = ""
@@ -308,8 +302,8 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
         ' This must run before the unit scaling below, because scaling overwrites downspeed and
         ' upspeed. Timer1 ticks every 1000 ms, so adding the per-second speed adds roughly the
         ' bytes moved in that second to the day's totals.
-        netdown = netdown + CDbl(downspeed.ToString())
-        netup = netup + CDbl(upspeed.ToString())
+        netdown = netdown + downspeed
+        netup = netup + upspeed
 
         ' The combined total is rebuilt from the two directions on every tick, so any loaded value
         ' is replaced on the first tick.
@@ -319,7 +313,6 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
         ' example, 3145728 is shown as 3 with M.
         If downspeed < 1024 Then
             dunit = ""
-            down = "B/s"
         ElseIf downspeed < 2 ^ 20 Then
             downspeed = downspeed / 1024
             dunit = "K"
@@ -331,7 +324,6 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
 
         If upspeed < 1024 Then
             ext2 = ""
-            up = "B/s"
         ElseIf upspeed < 2 ^ 20 Then
             upspeed = upspeed / 1024
             ext2 = "K"
@@ -381,8 +373,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
 
     Private Sub UpdateDBTime(ByVal sender As Object, ByVal e As System.EventArgs) Handles UploadData.Tick
 
-        Dim CCTest As DateTime = DateTime.Now
-        Dim ccdate = CCTest.ToString("ddMMyyyy")
+        Dim ccdate As String = DateTime.Now.ToString("ddMMyyyy")
 
         ' When the local date rolls over, the date key moves to the new day and the totals start
         ' from zero, or from what is stored for that key, before PreSave writes them.
@@ -405,7 +396,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
     Private Sub CheckClockNDay()
         Try
             Const SEPARATOR As Char = "="c
-            Dim Result As String = New String(DoServerRequest2("limits?key=" & appkey))
+            Dim Result As String = DoServerRequest2("limits?key=" & appkey)
             Dim VarArr() As String
             Dim Line As String
             For Each Line In Result.Split(ControlChars.Lf)
@@ -570,8 +561,8 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
             Dim appnmrvk As RegistryKey = Registry.CurrentUser.OpenSubKey("", True)
             ' This is called from Dispose, so the last position and topmost state are stored on
             ' every shutdown and restored by GetOffset.
-            appnmrvk.SetValue("NetMeterLeft", CType(Me.Location.X, Object))
-            appnmrvk.SetValue("NetMeterTop", CType(Me.Location.Y, Object))
+            appnmrvk.SetValue("NetMeterLeft", Me.Location.X)
+            appnmrvk.SetValue("NetMeterTop", Me.Location.Y)
             appnmrvk.SetValue("IsRevealed", Me.TopMost.ToString())
             appnmrvk.Close()
 
@@ -625,7 +616,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
         RemoveFromAutostart("NetMeter Revolution")
         AddToAutoStart _
             ("NetMeter Revolution",
-             "" & Application.ExecutablePath.ToString() & "")
+             Application.ExecutablePath)
 
     End Sub
     Private Sub HideAutoStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles DisableToolStripMenuItem.Click
@@ -693,7 +684,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
             oResponse = oWR.GetResponse().GetResponseStream()
             oSR = New StreamReader(oResponse)
 
-            sContents = New String(oSR.ReadToEnd())
+            sContents = oSR.ReadToEnd()
             oResponse.Dispose()
             oSR.Dispose()
             DoServerRequest2 = sContents
