@@ -19,10 +19,8 @@ Namespace App.Holders
                     ' Only this exact instance name is skipped; every other adapter gets an entry.
                     If instance <> "MS TCP Loopback" Then
                         Dim pcx As New CounterEntry(instance)
-                        pcx.RawCounter = New PerformanceCounter("Network Interface", "Bytes Received/sec", instance)
-                        ' Despite the names, RawCounter holds bytes received and BaseCounter holds
-                        ' bytes sent.
-                        pcx.BaseCounter = New PerformanceCounter("Network Interface", "Bytes Sent/sec", instance)
+                        pcx.ReceivedCounter = New PerformanceCounter("Network Interface", "Bytes Received/sec", instance)
+                        pcx.SentCounter = New PerformanceCounter("Network Interface", "Bytes Sent/sec", instance)
 
                         ValueClasses.Add(pcx)
                         ' Takes the first reading now, so the first ComputeDeltas gives bytes
@@ -57,18 +55,18 @@ Namespace App.Holders
             Private previousFirst As Long
             Private previousSecond As Long
 
-            Friend RawCounter As System.Diagnostics.PerformanceCounter
-            Friend BaseCounter As System.Diagnostics.PerformanceCounter
+            Friend ReceivedCounter As System.Diagnostics.PerformanceCounter
+            Friend SentCounter As System.Diagnostics.PerformanceCounter
             Friend IsPrimed As Boolean
             Friend Sub CaptureBaseline()
 
-                previousFirst = RawCounter.NextSample().RawValue
-                previousSecond = BaseCounter.NextSample().RawValue
+                previousFirst = ReceivedCounter.NextSample().RawValue
+                previousSecond = SentCounter.NextSample().RawValue
                 IsPrimed = True
             End Sub
             Friend Sub ComputeDeltas()
-                currentFirst = RawCounter.NextSample().RawValue
-                currentSecond = BaseCounter.NextSample().RawValue
+                currentFirst = ReceivedCounter.NextSample().RawValue
+                currentSecond = SentCounter.NextSample().RawValue
 
                 ' The raw value is a running byte total, so the difference is bytes since the
                 ' previous reading, e.g. 1,250,000 - 1,000,000 = 250,000.
