@@ -451,7 +451,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
 
         End Try
     End Sub
-    Private Sub showhideTrue(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowHideToolStripMenuItem.Click
+    Private Sub ShowHideFromMenu(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowHideToolStripMenuItem.Click
 
         If Me.Visible Then
             Me.Visible = False
@@ -610,7 +610,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
 
     End Sub
 
-    Private Sub ShowAutoStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles EnableToolStripMenuItem.Click
+    Private Sub EnableAutoStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles EnableToolStripMenuItem.Click
 
         ' Removing first makes Enable replace any existing entry with the current executable path.
         RemoveFromAutostart("NetMeter Revolution")
@@ -619,7 +619,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
              Application.ExecutablePath)
 
     End Sub
-    Private Sub HideAutoStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles DisableToolStripMenuItem.Click
+    Private Sub DisableAutoStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles DisableToolStripMenuItem.Click
         RemoveFromAutostart("NetMeter Revolution")
     End Sub
     Private Sub Form1_MouseDown _
@@ -649,12 +649,12 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
         Process.Start(Server & "donate")
 
     End Sub
-    Private Sub AlwaysTopResryalTrue(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrueToolStripMenuItem.Click
+    Private Sub AlwaysOnTopEnable(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrueToolStripMenuItem.Click
 
         Me.TopMost = True
 
     End Sub
-    Private Sub AlwaysTopResryalFalse(ByVal sender As Object, ByVal e As System.EventArgs) Handles FalseToolStripMenuItem.Click
+    Private Sub AlwaysOnTopDisable(ByVal sender As Object, ByVal e As System.EventArgs) Handles FalseToolStripMenuItem.Click
 
         Me.TopMost = False
 
