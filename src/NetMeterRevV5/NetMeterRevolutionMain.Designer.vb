@@ -9,7 +9,7 @@ Partial NotInheritable Class NetMeterRevolutionMain
         Try
             DoServerRequest2("offline?key=" & appkey)
             PreSave()
-            MovetoExitPosition()
+            SaveExitPosition()
             If disposing Then
                 ' Under Mono, a tray icon disposed while shown leaves a window whose finalizer blocks the exit.
                 NMTray.Visible = False

@@ -391,9 +391,9 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
 
         PreSave()
 
-        CheckClockNDay()
+        ReadLimits()
     End Sub
-    Private Sub CheckClockNDay()
+    Private Sub ReadLimits()
         Try
             Const SEPARATOR As Char = "="c
             Dim Result As String = DoServerRequest2("limits?key=" & appkey)
@@ -545,7 +545,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
 
         End Try
     End Sub
-    Private Sub MovetoExitPosition()
+    Private Sub SaveExitPosition()
 
         Try
             Dim rk As RegistryKey = Registry.CurrentUser.OpenSubKey("", True)
@@ -582,7 +582,7 @@ Partial Public NotInheritable Class NetMeterRevolutionMain
 
             Dim pointLeft As Integer = CInt(rk.GetValue("NetMeterLeft", Me.Left))
             Dim pointTop As Integer = CInt(rk.GetValue("NetMeterTop", Me.Top))
-            ' CBool parses the "True"/"False" text written by MovetoExitPosition. If the values
+            ' CBool parses the "True"/"False" text written by SaveExitPosition. If the values
             ' are absent, the current position and topmost state stay.
             Dim pointReveal As Boolean = CBool(rk.GetValue("IsRevealed", Me.TopMost))
 
