@@ -3,7 +3,7 @@ Imports System.Net.NetworkInformation
 Imports NetMeterRevV5
 Imports App.Tests.Desktop
 
-''' <summary>Jobs 9 to 14: what the form stores on the statistics server and reads from it.</summary>
+''' <summary>What the form stores on the statistics server and reads from it.</summary>
 <Collection("Desktop")>
 Public Class ServerTests
 

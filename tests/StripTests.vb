@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 Imports NetMeterRevV5
 Imports App.Tests.Desktop
 
-''' <summary>Jobs 1 to 8: the strip, its tray icon and menu, and what it keeps in the registry.</summary>
+''' <summary>The strip, its tray icon and menu, and what it keeps in the registry.</summary>
 <Collection("Desktop")>
 Public Class StripTests
 
